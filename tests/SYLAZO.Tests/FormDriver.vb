@@ -15,8 +15,12 @@ Public MustInherit Class FormDriver
         frm.Dispose()
     End Sub
 
+    Protected Shared Sub Raise(ByVal target As Control, ByVal raiser As String, ByVal e As EventArgs)
+        GetType(Control).GetMethod(raiser, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(target, {e})
+    End Sub
+
     Protected Shared Sub Press(ByVal target As Control, ByVal key As Keys, Optional ByVal down As Boolean = False)
-        GetType(Control).GetMethod(If(down, "OnKeyDown", "OnKeyUp"), BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(target, {New KeyEventArgs(key)})
+        Raise(target, If(down, "OnKeyDown", "OnKeyUp"), New KeyEventArgs(key))
     End Sub
 
     Protected Sub Scan(ByVal barcode As String)

@@ -130,7 +130,7 @@ Public Class SayimTests
         Scan("8690001")
         For Each key As Char In "5,x" & ChrW(8)
             Dim press As New KeyPressEventArgs(key)
-            GetType(Control).GetMethod("OnKeyPress", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm.txtMiktar, {press})
+            Raise(frm.txtMiktar, "OnKeyPress", press)
             Assert.Equal(key = "x"c, press.Handled)
         Next
         frm.txtMiktar.Text = ""
