@@ -3,7 +3,7 @@ Imports System.IO
 Public Class SayimTests
     Inherits FormDriver
 
-    Private ReadOnly folder As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName
+    Private ReadOnly file As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
 
     <Fact>
     Public Sub Start_ReadsIniAndPreparesTheCount()
@@ -76,7 +76,6 @@ Public Class SayimTests
     Public Sub Save_WritesBarcodeQuantityLinesToTxt()
         Count("8690001", "3")
         Count("8690002", "2,5")
-        Dim file As String = Path.Combine(folder, "sayim")
         ' Mono's dialog would add the extension itself; the program adds it where the dialog does not.
         frm.savefd.AddExtension = False
         Answering(Sub() frm.btnSakla.PerformClick(), file, DialogResult.OK)
@@ -85,18 +84,16 @@ Public Class SayimTests
 
     <Fact>
     Public Sub Open_LoadsLinesWithTotal()
-        Dim file As String = Path.Combine(folder, "sayim.txt")
-        IO.File.WriteAllLines(file, {"8690001;3", "8690002;2,5"})
-        Answering(Sub() frm.btnAc.PerformClick(), file)
+        IO.File.WriteAllLines(file & ".txt", {"8690001;3", "8690002;2,5"})
+        Answering(Sub() frm.btnAc.PerformClick(), file & ".txt")
         Assert.Equal(2.5, Rows.Rows.Find("8690002")("MIKTAR"))
         Assert.Equal("Satır:2 - Miktar:5,5 ", frm.lblToplamMiktar.Text)
     End Sub
 
     <Fact>
     Public Sub Open_BadLineStopsWithMessageAndKeepsWhatWasRead()
-        Dim file As String = Path.Combine(folder, "bozuk.txt")
-        IO.File.WriteAllLines(file, {"8690001;3", "8690002", "8690003;1"})
-        Dim messages = Answering(Sub() frm.btnAc.PerformClick(), file)
+        IO.File.WriteAllLines(file & ".txt", {"8690001;3", "8690002", "8690003;1"})
+        Dim messages = Answering(Sub() frm.btnAc.PerformClick(), file & ".txt")
         Assert.Single(messages)
         Assert.StartsWith("Hata:", messages(0))
         Assert.Equal(1, Rows.Rows.Count)
