@@ -75,6 +75,7 @@ Module EwsServer
                 Next
                 Dim client As New SmtpClient With {.DeliveryMethod = SmtpDeliveryMethod.SpecifiedPickupDirectory, .PickupDirectoryLocation = mailFolder}
                 client.Send(message)
+                ' Mono's MailMessage.Dispose leaves the attachments' files open.
                 For Each attachment As Attachment In message.Attachments
                     attachment.Dispose()
                 Next
