@@ -297,21 +297,26 @@ Public Class frm_Sayim
         frmStatusMessage.Show("Lütfen bekleyiniz...")
         Cursor.Current = Cursors.WaitCursor
 
-        Dim sw As StreamWriter = File.CreateText(strFilePath)
         Dim shIndex As Integer
-
-        For shIndex = 0 To (dsSayim.Tables(0).Rows.Count - 1)
-            Dim drAdd As DataRow = dsSayim.Tables(0).Rows(shIndex)
-            ' This writes the same "barcode;quantity" format that Button_Ac reads. The quantity
-            ' uses the current culture's number format, and CDbl uses the same when reading back.
-            sw.WriteLine(drAdd("BARKOD") & ";" & (drAdd("MIKTAR")).ToString)
-            drAdd = Nothing
-        Next shIndex
-
-        sw.Close()
+        Try
+            ' Using closes the file even when a write fails, as on a full disk or a removed card.
+            Using sw As StreamWriter = File.CreateText(strFilePath)
+                For shIndex = 0 To (dsSayim.Tables(0).Rows.Count - 1)
+                    Dim drAdd As DataRow = dsSayim.Tables(0).Rows(shIndex)
+                    ' This writes the same "barcode;quantity" format that Button_Ac reads. The quantity
+                    ' uses the current culture's number format, and CDbl uses the same when reading back.
+                    sw.WriteLine(drAdd("BARKOD") & ";" & (drAdd("MIKTAR")).ToString)
+                    drAdd = Nothing
+                Next shIndex
+            End Using
+            blnSaklandi = True
+        Catch ex As Exception
+            frmStatusMessage.Hide()
+            Cursor.Current = Cursors.Default
+            MsgBox("Hata:" & ex.Message, MsgBoxStyle.Critical, "UYARI")
+        End Try
         Cursor.Current = Cursors.Default
         frmStatusMessage.Hide()
-        blnSaklandi = True
     End Sub
 
     Private Sub txtMiktar_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtMiktar.GotFocus

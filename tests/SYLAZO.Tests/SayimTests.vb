@@ -12,6 +12,7 @@ Public Class SayimTests
         Assert.Equal("SAYIM", frm.grdTableStyle.MappingName)
         Assert.Equal(2, frm.grdTableStyle.GridColumnStyles.Count)
         Assert.Equal("Satır:0 - Miktar:0 ", frm.lblToplamMiktar.Text)
+
     End Sub
 
     <Fact>
@@ -80,6 +81,21 @@ Public Class SayimTests
         frm.savefd.AddExtension = False
         Answering(Sub() frm.btnSakla.PerformClick(), file, DialogResult.OK)
         Assert.Equal({"8690001;3", "8690002;2,5"}, IO.File.ReadAllLines(file & ".txt"))
+    End Sub
+
+    <Fact>
+    Public Sub Save_ReportsWriteErrorAndStaysUnsaved()
+        Count("8690001", "3")
+        frm.savefd.AddExtension = False
+        Dim messages As List(Of String)
+        Using IO.File.Create(file & ".txt")
+            messages = Answering(Sub() frm.btnSakla.PerformClick(), file, DialogResult.OK)
+        End Using
+        Assert.StartsWith("Hata:", messages.Last())
+        Assert.False(frmStatusMessage.Visible)
+        Assert.Equal(Cursors.Default, Cursor.Current)
+        messages = Answering(Sub() frm.btnYeni.PerformClick(), DialogResult.No)
+        Assert.Equal({"Henüz kaydedilmemiş. Kaydedilsin mi?"}, messages)
     End Sub
 
     <Fact>
