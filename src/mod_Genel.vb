@@ -4,6 +4,8 @@ Module mod_Genel
 
     Public pstrURL As String
     Public pstrMail As String
+    Public pstrUser As String
+    Public pstrPass As String
 
     Public pclrAlternate As Color = Color.FromArgb(&HE6, &HE6, &HE6)
     Public frmStatusMessage As New frm_Status
@@ -30,8 +32,8 @@ Module mod_Genel
         'Uzak Sunucudaki WebServisileri Tanımlamak İçin
         Try
             FenbedorWebService = New EWS.Service
-            'en uygun kullanıcı adı ve parolayı buraya girin
-            FenbedorWebService.Credentials = New Net.NetworkCredential("administrator", "YOUR_PASSWORD")
+            'kullanıcı adı ve parola EBI.ini'deki User ve Pass satırlarından gelir
+            FenbedorWebService.Credentials = New Net.NetworkCredential(pstrUser, pstrPass)
             ' Timeout is in milliseconds: 1800000 ms is 30 minutes.
             FenbedorWebService.Timeout = 1800000
             FenbedorWebService.Url = pstrURL
@@ -56,6 +58,8 @@ Module mod_Genel
             ' line overwrites an earlier one.
             If Mid(OkuTextlearileSatir, 1, 4) = "URL1" Then pstrURL = Mid(OkuTextlearileSatir, 8)
             If Mid(OkuTextlearileSatir, 1, 4) = "Mail" Then pstrMail = Mid(OkuTextlearileSatir, 8)
+            If Mid(OkuTextlearileSatir, 1, 4) = "User" Then pstrUser = Mid(OkuTextlearileSatir, 8)
+            If Mid(OkuTextlearileSatir, 1, 4) = "Pass" Then pstrPass = Mid(OkuTextlearileSatir, 8)
         End While
         SR.Close()
 

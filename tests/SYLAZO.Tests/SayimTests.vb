@@ -13,6 +13,14 @@ Public Class SayimTests
         Assert.Equal(2, frm.grdTableStyle.GridColumnStyles.Count)
         Assert.Equal("Satır:0 - Miktar:0 ", frm.lblToplamMiktar.Text)
 
+        ' The web service's account comes from EBI.ini, where a later line wins.
+        Dim ini As String = GetBackUpDirectory() & "\EBI.ini"
+        Dim given As String = IO.File.ReadAllText(ini)
+        IO.File.AppendAllText(ini, "User = sayim" & vbCrLf & "Pass = gizli" & vbCrLf)
+        IniDosyaOku()
+        IO.File.WriteAllText(ini, given)
+        Dim account = CType(FenbedorWebService.Credentials, Net.NetworkCredential)
+        Assert.Equal({"sayim", "gizli"}, {account.UserName, account.Password})
     End Sub
 
     <Fact>
