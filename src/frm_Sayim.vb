@@ -105,10 +105,10 @@ Public Class frm_Sayim
             dsSayim.Tables.Add("SAYIM")
 
             With dsSayim.Tables("SAYIM")
-                Dim colString As DataColumn = .Columns.Add("BARKOD", System.Type.GetType("System.String"))
-                colString.DefaultValue = ("")
-                Dim colPrice As DataColumn = .Columns.Add("MIKTAR", System.Type.GetType("System.Double"))
-                colPrice.DefaultValue = (0)
+                Dim colBarkod As DataColumn = .Columns.Add("BARKOD", System.Type.GetType("System.String"))
+                colBarkod.DefaultValue = ("")
+                Dim colMiktar As DataColumn = .Columns.Add("MIKTAR", System.Type.GetType("System.Double"))
+                colMiktar.DefaultValue = (0)
                 ' BARKOD as primary key makes Rows.Contains and Rows.Find work and keeps one row
                 ' per barcode.
                 .PrimaryKey = New System.Data.DataColumn() {.Columns("BARKOD")}
@@ -297,17 +297,17 @@ Public Class frm_Sayim
         frmStatusMessage.Show("Lütfen bekleyiniz...")
         Cursor.Current = Cursors.WaitCursor
 
-        Dim shIndex As Integer
+        Dim intIndex As Integer
         Try
             ' Using closes the file even when a write fails, as on a full disk or a removed card.
             Using sw As StreamWriter = File.CreateText(strFilePath)
-                For shIndex = 0 To (dsSayim.Tables(0).Rows.Count - 1)
-                    Dim drAdd As DataRow = dsSayim.Tables(0).Rows(shIndex)
+                For intIndex = 0 To (dsSayim.Tables(0).Rows.Count - 1)
+                    Dim drAdd As DataRow = dsSayim.Tables(0).Rows(intIndex)
                     ' This writes the same "barcode;quantity" format that Button_Ac reads. The quantity
                     ' uses the current culture's number format, and CDbl uses the same when reading back.
                     sw.WriteLine(drAdd("BARKOD") & ";" & (drAdd("MIKTAR")).ToString)
                     drAdd = Nothing
-                Next shIndex
+                Next intIndex
             End Using
             blnSaklandi = True
         Catch ex As Exception
@@ -376,12 +376,12 @@ Public Class frm_Sayim
                 .Select(.TextLength, 0)
             End If
 
-            Dim intMiktar As Double = 0
+            Dim dblMiktar As Double = 0
             ' Ekle stays disabled unless the text parses to a value above zero.
             btnEkle.Enabled = False
             Try
-                intMiktar = Convert.ToDouble(.Text)
-                If intMiktar > 0 Then btnEkle.Enabled = True
+                dblMiktar = Convert.ToDouble(.Text)
+                If dblMiktar > 0 Then btnEkle.Enabled = True
             Catch ex As Exception
 
             End Try
