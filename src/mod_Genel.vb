@@ -18,10 +18,10 @@ Module mod_Genel
             Return objDeger
         End If
     End Function
-    Public Function RestrictTxtDecimal(ByVal keyz As Integer) As Boolean
+    Public Function RestrictTxtDecimal(ByVal intKeyCode As Integer) As Boolean
         ' Returns False for digits (48–57), comma (44) and backspace (8); any other key code
         ' returns True.
-        If (keyz >= 48 And keyz <= 57) Or (keyz = 44) Or keyz = 8 Then
+        If (intKeyCode >= 48 And intKeyCode <= 57) Or (intKeyCode = 44) Or intKeyCode = 8 Then
             Return False
         Else
             Return True
@@ -48,18 +48,18 @@ Module mod_Genel
 
     Public Sub IniDosyaOku()
         Dim SR As StreamReader
-        Dim OkuTextlearileSatir As String = Nothing
+        Dim strSatir As String = Nothing
         SR = File.OpenText(GetBackUpDirectory() & "\EBI.ini")
 
         While SR.Peek >= 0
-            OkuTextlearileSatir = SR.ReadLine()
+            strSatir = SR.ReadLine()
 
             ' The value starts at the 8th character, so "URL1 = x" yields "x"; a later matching
             ' line overwrites an earlier one.
-            If Mid(OkuTextlearileSatir, 1, 4) = "URL1" Then pstrURL = Mid(OkuTextlearileSatir, 8)
-            If Mid(OkuTextlearileSatir, 1, 4) = "Mail" Then pstrMail = Mid(OkuTextlearileSatir, 8)
-            If Mid(OkuTextlearileSatir, 1, 4) = "User" Then pstrUser = Mid(OkuTextlearileSatir, 8)
-            If Mid(OkuTextlearileSatir, 1, 4) = "Pass" Then pstrPass = Mid(OkuTextlearileSatir, 8)
+            If Mid(strSatir, 1, 4) = "URL1" Then pstrURL = Mid(strSatir, 8)
+            If Mid(strSatir, 1, 4) = "Mail" Then pstrMail = Mid(strSatir, 8)
+            If Mid(strSatir, 1, 4) = "User" Then pstrUser = Mid(strSatir, 8)
+            If Mid(strSatir, 1, 4) = "Pass" Then pstrPass = Mid(strSatir, 8)
         End While
         SR.Close()
 
