@@ -60,9 +60,6 @@ Public Class frm_Sayim
 
     Private Sub GridKolonHazirla()
         Try
-            Dim clrAlternate As Drawing.Color
-            clrAlternate = pclrAlternate
-
             grdTableStyle.GridColumnStyles.Clear()
             Dim TStyle1 As New DataGridCustomColumns.DataGridCustomTextBoxColumn
             With TStyle1
@@ -72,7 +69,7 @@ Public Class frm_Sayim
                 ' Column widths are fractions of the grid width: at 240 px, Barkod is 120 and
                 ' Miktar is 60.
                 .Width = grdListe.Width * 50 / 100
-                .AlternatingBackColor = clrAlternate
+                .AlternatingBackColor = pclrAlternate
                 .ReadOnly = True
             End With
             grdTableStyle.GridColumnStyles.Add(TStyle1)
@@ -85,7 +82,7 @@ Public Class frm_Sayim
                 .Format = "#,##0.00"
                 .Width = grdListe.Width * 25 / 100
                 .Alignment = HorizontalAlignment.Right
-                .AlternatingBackColor = clrAlternate
+                .AlternatingBackColor = pclrAlternate
                 .ReadOnly = True
             End With
             grdTableStyle.GridColumnStyles.Add(TStyle2)
@@ -153,7 +150,7 @@ Public Class frm_Sayim
         Try
             myStreamReader = File.OpenText(strFilePath)
             Dim strKayit As String
-            Dim strDizi() As Object
+            Dim strDizi() As String
             Dim drAdd As DataRow
 
             dblToplamMiktar = 0
@@ -161,13 +158,13 @@ Public Class frm_Sayim
                 strKayit = myStreamReader.ReadLine
                 strDizi = strKayit.Split(";")
                 ' Lines with a blank barcode are skipped rather than treated as errors.
-                If strDizi(0).ToString.Trim.Length > 0 Then
+                If strDizi(0).Trim.Length > 0 Then
                     drAdd = dsSayim.Tables(0).NewRow
-                    drAdd("BARKOD") = strDizi(0).ToString.Trim
+                    drAdd("BARKOD") = strDizi(0).Trim
                     ' Each line is "barcode;quantity". A line with no ";" or a quantity that will
                     ' not parse throws, and so does a barcode repeated in the file. Loading then
                     ' stops, but the rows read so far and their total are kept.
-                    drAdd("MIKTAR") = CDbl(strDizi(1).ToString.Trim)
+                    drAdd("MIKTAR") = CDbl(strDizi(1).Trim)
                     dsSayim.Tables(0).Rows.Add(drAdd)
                     dblToplamMiktar = dblToplamMiktar + drAdd("MIKTAR")
                     ToplamMiktarGoster()
@@ -200,7 +197,7 @@ Public Class frm_Sayim
         Try
             ' This rejects zero and text that does not parse. Each failure shows its own message
             ' and returns focus to the quantity box.
-            blnReturn = IIf(Convert.ToDouble(txtMiktar.Text) = 0, False, True)
+            blnReturn = (Convert.ToDouble(txtMiktar.Text) <> 0)
         Catch ex As Exception
             MsgBox("Hatalı miktar girişi.", MsgBoxStyle.Exclamation, "UYARI")
             txtMiktar.Focus()
@@ -305,8 +302,7 @@ Public Class frm_Sayim
                     Dim drAdd As DataRow = dsSayim.Tables(0).Rows(intIndex)
                     ' This writes the same "barcode;quantity" format that Button_Ac reads. The quantity
                     ' uses the current culture's number format, and CDbl uses the same when reading back.
-                    sw.WriteLine(drAdd("BARKOD") & ";" & (drAdd("MIKTAR")).ToString)
-                    drAdd = Nothing
+                    sw.WriteLine(drAdd("BARKOD") & ";" & drAdd("MIKTAR").ToString)
                 Next intIndex
             End Using
             blnSaklandi = True
@@ -442,8 +438,7 @@ Public Class frm_Sayim
     End Sub
 
     Private Function DeviceName() As String
-        Dim strName As String = System.Net.Dns.GetHostName()
-        Return strName
+        Return System.Net.Dns.GetHostName()
     End Function
 
     Private Function ReadFile(ByVal FilePath As String) As Byte()
